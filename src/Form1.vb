@@ -179,12 +179,27 @@ Public Class Form1
 
                 Next
 
+                ' The report is complete, so it can be saved.
+                btnSave.Enabled = True
+
             Catch ex As Exception
                 ' Lines already written before the exception stay in the box.
                 MsgBox(ex.Message, vbExclamation + vbOKOnly, "Application error")
                 Exit Sub
             End Try
 
+        End If
+
+    End Sub
+
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
+        Dim fileDlg1 As New SaveFileDialog
+
+        fileDlg1.Filter = "Text (*.txt)|*.txt|All files (*.*)|*.*"
+
+        ' Cancel writes nothing.
+        If fileDlg1.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+            File.WriteAllText(fileDlg1.FileName, TextBox1.Text, Encoding.UTF8)
         End If
 
     End Sub

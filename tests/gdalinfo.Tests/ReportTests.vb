@@ -28,7 +28,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub ReportsPickedFile()
+    Public Sub ReportsPickedFileAndSavesIt()
         Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
         ' 101 x 50 pixels of 30 m from (500000, 4200000), with no-data, a color table and one overview.
         File.WriteAllText(Path.Combine(dir, "a.vrt"),
@@ -44,6 +44,7 @@ Public Class ReportTests
 
         Dim form As New gdalinfo.Form1
         form.Show()
+        Assert.False(form.btnSave.Enabled)
         AnswerDialog(Path.Combine(dir, "a.tif"))
         form.Button2.PerformClick()
         Dim report = form.TextBox1.Text
@@ -74,6 +75,10 @@ Public Class ReportTests
         Assert.Contains("   Minimum: 1" & vbCrLf & "   Maximum: 6" & vbCrLf, report)
         Assert.DoesNotContain("color table", report)
         Assert.DoesNotContain("OverView", report)
+
+        AnswerDialog(Path.Combine(dir, "report.txt"))
+        form.btnSave.PerformClick()
+        Assert.Equal(report, File.ReadAllText(Path.Combine(dir, "report.txt")))
         form.Close()
     End Sub
 

@@ -6,7 +6,7 @@ Public Class StartTests
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                t.Stop()
-                               shown = Application.OpenForms(0)
+                               shown = Application.OpenForms(Application.OpenForms.Count - 1)
                                Assert.True(shown.Visible)
                                shown.Close()
                            End Sub
