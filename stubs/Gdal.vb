@@ -154,8 +154,10 @@ Namespace OSGeo.GDAL
         Public Function GetMetadata(ByVal domain As String) As String()
             Dim list As IntPtr = GDALGetMetadata(h, domain)
             Dim items As New List(Of String)
-            Do While list <> IntPtr.Zero AndAlso Marshal.ReadIntPtr(list, items.Count * IntPtr.Size) <> IntPtr.Zero
-                items.Add(Str(Marshal.ReadIntPtr(list, items.Count * IntPtr.Size)))
+            Do While list <> IntPtr.Zero
+                Dim entry As IntPtr = Marshal.ReadIntPtr(list, items.Count * IntPtr.Size)
+                If entry = IntPtr.Zero Then Exit Do
+                items.Add(Str(entry))
             Loop
             Return items.ToArray()
         End Function
