@@ -21,6 +21,8 @@ Public Class Form1
         If fileDlg1.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
             ' The box is cleared before each open, so it only ever holds one file's report.
             TextBox1.Text = ""
+            ' The report lets the form handle events as it goes, so picking again waits for it.
+            Button2.Enabled = False
             
             Try
                 Dim ds As Dataset
@@ -29,7 +31,7 @@ Public Class Form1
 
                 If ds Is Nothing Then
                     MsgBox("Can't open " & fileDlg1.FileName, vbExclamation + vbOKOnly, "file open error")
-                    Environment.Exit(-1)
+                    Exit Sub
                 End If
 
                 infoTextLineOut("Raster Filename: " + fileDlg1.FileName)   
@@ -178,6 +180,7 @@ Public Class Form1
                     Next
 
                 Next
+                ds.Dispose()
 
                 ' The report is complete, so it can be saved.
                 btnSave.Enabled = True
@@ -186,6 +189,8 @@ Public Class Form1
                 ' Lines already written before the exception stay in the box.
                 MsgBox(ex.Message, vbExclamation + vbOKOnly, "Application error")
                 Exit Sub
+            Finally
+                Button2.Enabled = True
             End Try
 
         End If

@@ -54,6 +54,7 @@ Namespace OSGeo.GDAL
     Friend Module Native
         Declare Sub CPLSetConfigOption Lib "libgdal.so.32" (ByVal key As String, ByVal value As String)
         Declare Sub GDALAllRegister Lib "libgdal.so.32" ()
+        Declare Sub GDALClose Lib "libgdal.so.32" (ByVal ds As IntPtr)
         Declare Function GDALOpen Lib "libgdal.so.32" (ByVal path As String, ByVal eAccess As Access) As IntPtr
         Declare Function GDALGetDataTypeName Lib "libgdal.so.32" (ByVal eType As DataType) As IntPtr
         Declare Function GDALGetColorInterpretationName Lib "libgdal.so.32" (ByVal eInterp As ColorInterp) As IntPtr
@@ -169,6 +170,13 @@ Namespace OSGeo.GDAL
         Public Function GetRasterBand(ByVal n As Integer) As Band
             Return New Band(GDALGetRasterBand(h, n))
         End Function
+
+        ''' <summary>
+        ''' Closes the file; the dataset and its bands are not used after this.
+        ''' </summary>
+        Public Sub Dispose()
+            GDALClose(h)
+        End Sub
     End Class
 
     Public Class Driver

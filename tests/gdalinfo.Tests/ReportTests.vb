@@ -65,6 +65,20 @@ Public Class ReportTests
             "      OverView 0 :", "         DataType: 1", "         Size (51,25)",
             "         PaletteInterp: GCI_PaletteIndex", ""}), report)
 
+        ' A file GDAL cannot read gets a message; the window stays for the next pick.
+        File.WriteAllText(Path.Combine(dir, "c.tif"), "not a raster")
+        Dim message As Form = Nothing
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               message = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "file open error")
+                               If message IsNot Nothing Then t.Stop() : message.Close()
+                           End Sub
+        t.Start()
+        AnswerDialog(Path.Combine(dir, "c.tif"))
+        form.Button2.PerformClick()
+        Assert.NotNull(message)
+        Assert.Equal("", form.TextBox1.Text)
+
         AnswerDialog(Path.Combine(dir, "b.xyz"))
         form.Button2.PerformClick()
         report = form.TextBox1.Text
