@@ -50,47 +50,47 @@ Public Class Form1
 
                 infoTextLineOut("Using driver " + drv.LongName)
 
-                Dim papszFileList As String()
-                papszFileList = ds.GetMetadata("")
+                Dim papszMetadata As String()
+                papszMetadata = ds.GetMetadata("")
                 ' Each metadata domain can be empty. Its heading and blank separator are written
                 ' only when there are entries.
-                If (papszFileList.Length > 0) Then
+                If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Metadata:")
-                    For iMeta As Integer = 0 To papszFileList.Length - 1
-                        infoTextLineOut("    " + CStr(iMeta) + ":  " + CStr(papszFileList(iMeta)))
+                    For iMeta As Integer = 0 To papszMetadata.Length - 1
+                        infoTextLineOut("    " + CStr(iMeta) + ":  " + CStr(papszMetadata(iMeta)))
                     Next
                     infoTextLineOut("")
                 End If
 
                 ' ---- List image structure metadata.
 
-                papszFileList = ds.GetMetadata("IMAGE_STRUCTURE")
-                If (papszFileList.Length > 0) Then
+                papszMetadata = ds.GetMetadata("IMAGE_STRUCTURE")
+                If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Image Structure Metadata:")
-                    For iStruct As Integer = 0 To papszFileList.Length - 1
-                        infoTextLineOut("    " + CStr(iStruct) + ":  " + CStr(papszFileList(iStruct)))
+                    For iStruct As Integer = 0 To papszMetadata.Length - 1
+                        infoTextLineOut("    " + CStr(iStruct) + ":  " + CStr(papszMetadata(iStruct)))
                     Next
                     infoTextLineOut("")
                 End If
 
                 ' ---- List subdatasets.
 
-                papszFileList = ds.GetMetadata("SUBDATASETS")
-                If (papszFileList.Length > 0) Then
+                papszMetadata = ds.GetMetadata("SUBDATASETS")
+                If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Subdatasets:")
-                    For iSub As Integer = 0 To papszFileList.Length - 1
-                        infoTextLineOut("    " + CStr(iSub) + ":  " + CStr(papszFileList(iSub)))
+                    For iSub As Integer = 0 To papszMetadata.Length - 1
+                        infoTextLineOut("    " + CStr(iSub) + ":  " + CStr(papszMetadata(iSub)))
                     Next
                     infoTextLineOut("")
                 End If
 
                 ' ---- List geolocation.
 
-                papszFileList = ds.GetMetadata("GEOLOCATION")
-                If (papszFileList.Length > 0) Then
+                papszMetadata = ds.GetMetadata("GEOLOCATION")
+                If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Geolocation:")
-                    For iGeo As Integer = 0 To papszFileList.Length - 1
-                        infoTextLineOut("    " + CStr(iGeo) + ":  " + CStr(papszFileList(iGeo)))
+                    For iGeo As Integer = 0 To papszMetadata.Length - 1
+                        infoTextLineOut("    " + CStr(iGeo) + ":  " + CStr(papszMetadata(iGeo)))
                     Next
                     infoTextLineOut("")
                 End If
