@@ -57,7 +57,7 @@ Public Class Form1
                 If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Metadata:")
                     For iMeta As Integer = 0 To papszMetadata.Length - 1
-                        infoTextLineOut("    " + CStr(iMeta) + ":  " + CStr(papszMetadata(iMeta)))
+                        infoTextLineOut("    " + CStr(iMeta) + ":  " + papszMetadata(iMeta))
                     Next
                     infoTextLineOut("")
                 End If
@@ -68,7 +68,7 @@ Public Class Form1
                 If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Image Structure Metadata:")
                     For iStruct As Integer = 0 To papszMetadata.Length - 1
-                        infoTextLineOut("    " + CStr(iStruct) + ":  " + CStr(papszMetadata(iStruct)))
+                        infoTextLineOut("    " + CStr(iStruct) + ":  " + papszMetadata(iStruct))
                     Next
                     infoTextLineOut("")
                 End If
@@ -79,7 +79,7 @@ Public Class Form1
                 If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Subdatasets:")
                     For iSub As Integer = 0 To papszMetadata.Length - 1
-                        infoTextLineOut("    " + CStr(iSub) + ":  " + CStr(papszMetadata(iSub)))
+                        infoTextLineOut("    " + CStr(iSub) + ":  " + papszMetadata(iSub))
                     Next
                     infoTextLineOut("")
                 End If
@@ -90,7 +90,7 @@ Public Class Form1
                 If (papszMetadata.Length > 0) Then
                     infoTextLineOut("  Geolocation:")
                     For iGeo As Integer = 0 To papszMetadata.Length - 1
-                        infoTextLineOut("    " + CStr(iGeo) + ":  " + CStr(papszMetadata(iGeo)))
+                        infoTextLineOut("    " + CStr(iGeo) + ":  " + papszMetadata(iGeo))
                     Next
                     infoTextLineOut("")
                 End If
