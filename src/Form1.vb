@@ -262,7 +262,6 @@ Public Class Form1
 
     Private Function SetupGDALOGR() As Boolean
         Dim bRes As Boolean = False
-        Dim strOSGEO4WBIN As String = System.Environment.GetEnvironmentVariable("PATH")
         Dim strOSGEO4W_ROOT As String = "C:\Program Files"
         Dim strCPL_TMPDIR As String = "c:\tmp"
         Dim strGDAL_CACHEMAX As String = "100000"
